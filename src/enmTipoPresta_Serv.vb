@@ -10,3 +10,17 @@ Public Enum enmSERVICIOSAFIP
     AUTHSERVER = 2
     DBSERVER = 3
 End Enum
+Public Enum enmTipo_Comprobante
+    FacturaA = 1
+    NotaDebitoA = 2
+    NotaCreditoA = 3
+    FacturaB = 6
+    NotaDebitoB = 7
+    NotaCreditoB = 8
+End Enum
+Public Enum enmTipo_DOC
+    CUIT = 80
+    CUIL = 86
+    DNI = 96
+    Otro = 99
+End Enum
