@@ -186,7 +186,7 @@ Public Module AfipStub
         Dim cabecera As XElement = E("FecResp", E("id", id), E("resultado", "R"), E("motivo", If(motivoCabecera, "00")), E("reproceso", "N"))
         Dim respuesta As New XElement("respuesta", cabecera, E("FedResp", respuestas), RError(0, ""))
         If motivoCabecera Is Nothing Then
-            If aceptados = detalles.Count And aceptados > 0 Then
+            If aceptados = detalles.Count AndAlso aceptados > 0 Then
                 cabecera.Element(FE + "resultado").Value = "A"
             ElseIf aceptados > 0 Then
                 cabecera.Element(FE + "resultado").Value = "P"
