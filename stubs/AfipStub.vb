@@ -183,14 +183,10 @@ Public Module AfipStub
                              E("motivo", motivo), E("fecha_vto", vto)))
         Next
 
-        Dim cabecera As XElement = E("FecResp", E("id", id), E("resultado", "R"), E("motivo", If(motivoCabecera, "00")), E("reproceso", "N"))
+        Dim resultadoCabecera As String = If(aceptados = 0, "R", If(aceptados = detalles.Count, "A", "P"))
+        Dim cabecera As XElement = E("FecResp", E("id", id), E("resultado", resultadoCabecera), E("motivo", If(motivoCabecera, "00")), E("reproceso", "N"))
         Dim respuesta As New XElement("respuesta", cabecera, E("FedResp", respuestas), RError(0, ""))
         If motivoCabecera Is Nothing Then
-            If aceptados = detalles.Count AndAlso aceptados > 0 Then
-                cabecera.Element(FE + "resultado").Value = "A"
-            ElseIf aceptados > 0 Then
-                cabecera.Element(FE + "resultado").Value = "P"
-            End If
             Procesados(cuit & "|" & id) = respuesta
             UltimoId(cuit) = CLng(id)
         End If
