@@ -33,8 +33,10 @@ Public Class FacturaElectronica
         m_CUIT = p_CUIT
         m_PuntoVenta = p_Punto_Venta
         ' Every request carries a single invoice detail. RegistrarFactura and
-        ' ObtenerDatosOperacion set this again themselves.
+        ' ObtenerDatosOperacion set this again themselves. Invoices are for services until
+        ' Tipo_Servicio_de_Factura says otherwise.
         objFECabeceraRequest.cantidadreg = 1
+        objFECabeceraRequest.presta_serv = 1
 
         m_URL_WS_FACTU = p_URL_WS_FACTU
         objWSFE.Url = m_URL_WS_FACTU
@@ -147,7 +149,6 @@ Public Class FacturaElectronica
 
         objFECabeceraRequest.id = p_PROCESO_ID
         objFECabeceraRequest.cantidadreg = 1
-        objFECabeceraRequest.presta_serv = 1
 
         With objFEDetalleRequest
             .tipo_cbte = p_Tipo_cbte
@@ -193,8 +194,8 @@ Public Class FacturaElectronica
                 objRespuestaRegistroFactura.CodigoError = objFEResponse.RError.percode
                 objRespuestaRegistroFactura.MensajeError = objFEResponse.RError.perrmsg
                 If objRespuestaRegistroFactura.CodigoError = 0 Then
-                    objRespuestaRegistroFactura.Resultado = objFEResponse.FecResp.resultado
-                    objRespuestaRegistroFactura.Motivo = objFEResponse.FecResp.motivo
+                    objRespuestaRegistroFactura.Resultado = objFEResponse.FecResp?.resultado
+                    objRespuestaRegistroFactura.Motivo = objFEResponse.FecResp?.motivo
                 End If
             Else
                 ' On a header-level rejection with motivo "00", the reason is in the detail
@@ -274,16 +275,16 @@ Public Class FacturaElectronica
                 objRespuestaRegistroFactura.CodigoError = objFEResponse.RError.percode
                 objRespuestaRegistroFactura.MensajeError = objFEResponse.RError.perrmsg
                 If objRespuestaRegistroFactura.CodigoError = 0 Then
-                    objRespuestaRegistroFactura.Resultado = objFEResponse.FecResp.resultado
-                    objRespuestaRegistroFactura.Motivo = objFEResponse.FecResp.motivo
+                    objRespuestaRegistroFactura.Resultado = objFEResponse.FecResp?.resultado
+                    objRespuestaRegistroFactura.Motivo = objFEResponse.FecResp?.motivo
                 End If
             Else
                 If objFEResponse.FecResp.resultado = "R" Then
                     objRespuestaRegistroFactura.Resultado = objFEResponse.FecResp.resultado
-                    ' Unlike RegistrarFactura, a rejection with any other motivo leaves Motivo
-                    ' unset here.
                     If objFEResponse.FecResp.motivo = "00" Then
                         objRespuestaRegistroFactura.Motivo = objFEResponse.FedResp(0).motivo
+                    Else
+                        objRespuestaRegistroFactura.Motivo = objFEResponse.FecResp.motivo
                     End If
                 Else
                     objRespuestaRegistroFactura.Resultado = objFEResponse.FedResp(0).resultado

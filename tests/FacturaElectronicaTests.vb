@@ -143,8 +143,9 @@ Public Class FacturaElectronicaTests
     <Fact>
     Public Sub TipoServicio_EsElPrestaServEnviado()
         Dim factura As FacturaElectronica = NuevaFactura(NuevaCarpeta())
-        Assert.Equal(enmTipoPresta_Serv.Otros, factura.Tipo_Servicio_de_Factura)
-        Registrar(factura, factura.ObtenerUltimoIDProceso() + 1, factura.ObtenerUltimoNroFacturaRegistrado(enmTipo_Comprobante.FacturaA, 1) + 1)
         Assert.Equal(enmTipoPresta_Serv.Servicios, factura.Tipo_Servicio_de_Factura)
+        factura.Tipo_Servicio_de_Factura = enmTipoPresta_Serv.Otros
+        Registrar(factura, factura.ObtenerUltimoIDProceso() + 1, factura.ObtenerUltimoNroFacturaRegistrado(enmTipo_Comprobante.FacturaA, 1) + 1)
+        Assert.Equal(enmTipoPresta_Serv.Otros, factura.Tipo_Servicio_de_Factura)
     End Sub
 End Class
