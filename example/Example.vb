@@ -6,8 +6,6 @@ Module Example
     Sub Main(ByVal args() As String)
         Dim url As String = If(args.Length > 0, args(0), "http://127.0.0.1:8080").TrimEnd("/"c)
         Dim carpeta As String = Path.Combine(Path.GetTempPath(), "wsfe-example")
-        Directory.CreateDirectory(Path.Combine(carpeta, "ta"))
-        Directory.CreateDirectory(Path.Combine(carpeta, "log"))
 
         Dim factura As New FacturaElectronica("20123456789", 1, Path.Combine("stubs", "prueba.pfx"), url & "/wsaa", url & "/wsfe",
                                               Path.Combine(carpeta, "ta"), Path.Combine(carpeta, "log") & "/")
