@@ -56,9 +56,7 @@ Public Class RespuestaRegistroFactura
 
     Public Property NroFactura() As Long
         Get
-            Dim xNroFactura As Long
-            xNroFactura = _NroFactura
-            Return xNroFactura
+            Return _NroFactura
         End Get
         Set(ByVal Value As Long)
             _NroFactura = Value
