@@ -60,7 +60,7 @@ Public Class FacturaElectronica
         Try
             objAutenticacion = New Login(p_PATH_TAXML)
             objAutenticacion.UbicacionCertificado = p_CERTIF_PATH
-            objAutenticacion.UrlWebServices = (p_URL_WS_AUT)
+            objAutenticacion.UrlWebServices = p_URL_WS_AUT
             objAutenticacion.IdServicioNegocio = m_IdServicioNegocio
             ' Any failure here aborts the constructor through the rethrow below.
             objAutenticacion.ObtenerTicketAcceso()
