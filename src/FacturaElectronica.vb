@@ -36,7 +36,7 @@ Public Class FacturaElectronica
         ' ObtenerDatosOperacion set this again themselves. Invoices are for services until
         ' Tipo_Servicio_de_Factura says otherwise.
         objFECabeceraRequest.cantidadreg = 1
-        objFECabeceraRequest.presta_serv = 1
+        objFECabeceraRequest.presta_serv = enmTipoPresta_Serv.Servicios
 
         m_URL_WS_FACTU = p_URL_WS_FACTU
         objWSFE.Url = m_URL_WS_FACTU
